@@ -38,6 +38,8 @@ Public Class FormRemoteControllerTests
     Public Sub New(started As StartedForm)
         Me.started = started
         form = started.Form
+        ' As Application.Run does, so that MeasurementWorker's completion runs on this thread.
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
     End Sub
 
     Private Function Find(name As String) As Control
