@@ -11,10 +11,14 @@ stubs/lib%.so: stubs/%.c stubs/transceiver_address.h
 stubs/me-standin: stubs/me-standin.c stubs/transceiver_address.h
 	$(CC) $(CFLAGS) -o $@ $<
 
+# Mono opens the display once and closes it before it opens it for good; -noreset keeps Xvfb from
+# resetting in between, when the second connection can fail.
+XVFB_RUN = xvfb-run -a -s "-screen 0 1280x1024x24 -noreset"
+
 test: $(STUBS)
 	dotnet build tests/RemoteControllerVB.Tests.vbproj
 	stubs/me-standin ME 1500 & pid=$$!; \
-	xvfb-run -a mono $(XUNIT) tests/bin/Debug/net48/RemoteControllerVB.Tests.dll; status=$$?; \
+	$(XVFB_RUN) mono $(XUNIT) tests/bin/Debug/net48/RemoteControllerVB.Tests.dll; status=$$?; \
 	kill $$pid; exit $$status
 
 run: $(STUBS)

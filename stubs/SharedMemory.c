@@ -25,7 +25,7 @@ int SharedMemory_StartSharingA(const char *filename, int length, int *result)
     *result = 1;
     if (fd < 0)
         return 0;
-    if (length <= 0 || ftruncate(fd, length) != 0
+    if (ftruncate(fd, length) != 0
         || mmap(NULL, (size_t)length, PROT_READ | PROT_WRITE, MAP_SHARED, fd, 0) == MAP_FAILED) {
         close(fd);
         return 0;
@@ -43,7 +43,7 @@ int SharedMemory_ShareA(const char *filename, const unsigned char *contents, int
     int fd = open_block(filename, O_RDWR);
     if (fd < 0)
         return -1;
-    if (fstat(fd, &block) != 0 || block.st_size == 0
+    if (fstat(fd, &block) != 0
         || (start = mmap(NULL, (size_t)block.st_size, PROT_READ | PROT_WRITE, MAP_SHARED, fd, 0)) == MAP_FAILED) {
         close(fd);
         return -1;

@@ -94,17 +94,14 @@ static const char *save(const char *path, char *reply, size_t size)
     FILE *file;
     if (measurement.number == 0)
         return "ERROR: no measurement has been taken";
-    if (!(file = fopen(path, "w"))) {
-        snprintf(reply, size, "ERROR: cannot write %s: %s", path, strerror(errno));
-        return reply;
-    }
     strftime(started, sizeof started, "%Y-%m-%d %H:%M:%S", localtime(&measurement.started));
-    fprintf(file, "measurement %d\nstarted %s\nduration_ms %ld\n", measurement.number, started, measurement.ran_ms);
-    if (fclose(file) != 0) {
-        snprintf(reply, size, "ERROR: cannot write %s: %s", path, strerror(errno));
-        return reply;
+    if ((file = fopen(path, "w"))) {
+        fprintf(file, "measurement %d\nstarted %s\nduration_ms %ld\n", measurement.number, started, measurement.ran_ms);
+        if (fclose(file) == 0)
+            return "OK";
     }
-    return "OK";
+    snprintf(reply, size, "ERROR: cannot write %s: %s", path, strerror(errno));
+    return reply;
 }
 
 static const char *answer(char *command, long measure_ms, char *reply, size_t size)
