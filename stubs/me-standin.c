@@ -134,8 +134,8 @@ int main(int argc, char **argv)
         return 1;
     }
     signal(SIGPIPE, SIG_IGN);
+    setvbuf(stdout, NULL, _IOLBF, 0); /* each line shows at once, also when stdout is a file */
     printf("me-standin: holding %s, measuring for %ld ms\n", name, measure_ms);
-    fflush(stdout);
     for (;;) {
         char message[8192], reply[8400], *command, *out;
         size_t size = 0, sent;
@@ -148,10 +148,8 @@ int main(int argc, char **argv)
             size += (size_t)n;
         command = n < 0 ? NULL : convert("UTF-8", "UTF-16LE", message, size & ~(size_t)1, &length);
         printf("me-standin: <- %s\n", command ? command : "?");
-        fflush(stdout);
         text = command ? answer(command, measure_ms, reply, sizeof reply) : "ERROR: unreadable message";
         printf("me-standin: -> %s\n", text);
-        fflush(stdout);
         if ((out = convert("UTF-16LE", "UTF-8", text, strlen(text), &length)))
             for (sent = 0; sent < length && (n = send(client, out + sent, length - sent, 0)) > 0; sent += (size_t)n)
                 ;
