@@ -30,7 +30,7 @@ Public Class FormRemoteController
         ButtonMeasurement.Enabled = False
         ButtonSave.Enabled = False
 
-        MeasurementWorker.RunWorkerAsync()
+        MeasurementWorker.RunWorkerAsync(TextBoxDestination.Text)
     End Sub
 
     Private Sub ButtonSave_Click(sender As Object, e As EventArgs) Handles ButtonSave.Click
@@ -72,7 +72,7 @@ Public Class FormRemoteController
         Dim destination As String
         Dim command As String
 
-        destination = TextBoxDestination.Text
+        destination = e.Argument
         command = "WinMsgScript::doMeasurement()"
         ' The reply is kept in a field and read in RunWorkerCompleted, which runs after DoWork has
         ' finished.
