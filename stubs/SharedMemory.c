@@ -25,8 +25,7 @@ int SharedMemory_StartSharingA(const char *filename, int length, int *result)
     *result = 1;
     if (fd < 0)
         return 0;
-    if (ftruncate(fd, length) != 0
-        || mmap(NULL, (size_t)length, PROT_READ | PROT_WRITE, MAP_SHARED, fd, 0) == MAP_FAILED) {
+    if (ftruncate(fd, length) != 0) {
         close(fd);
         return 0;
     }
