@@ -3,12 +3,11 @@ Public Class FormRemoteController
 
     Private Sub FormRemoteController_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim Result As Integer
-        Dim Result2 As Integer
         Result = MessageTransceiver_Start("VBRemoteController")
         If Result = 0 Then
             ' The abort channel opens only after messaging has started. Its name must match the
             ' one written to in ButtonAbort_Click.
-            Result2 = SharedMemory.StartSharing("Local\PrideTix_PluginWinMsgRemoteScriptingME_Abort", 1024, Result)
+            SharedMemory.StartSharing("Local\PrideTix_PluginWinMsgRemoteScriptingME_Abort", 1024, Result)
         End If
         If Result = 0 Then
                 TextBoxStatus.BackColor = Color.Green
@@ -62,10 +61,9 @@ Public Class FormRemoteController
 
     Private Sub ButtonAbort_Click(sender As Object, e As EventArgs) Handles ButtonAbort.Click
         Dim message As Byte()
-        Dim count As Integer
         ' Encoding.Default is the system ANSI code page.
         message = System.Text.Encoding.Default.GetBytes("[CANCEL]")
-        count = SharedMemory.Share("Local\PrideTix_PluginWinMsgRemoteScriptingME_Abort", message, message.Length)
+        SharedMemory.Share("Local\PrideTix_PluginWinMsgRemoteScriptingME_Abort", message, message.Length)
     End Sub
 
     Private Sub MeasurementWorker_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles MeasurementWorker.DoWork
