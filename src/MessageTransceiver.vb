@@ -50,7 +50,7 @@ Module MessageTransceiver
         Dim Result As String
         ' A null pointer becomes "(null)" rather than Nothing, so callers always get a string, and
         ' it never equals "OK".
-        If lpStr = 0 Then
+        If lpStr = IntPtr.Zero Then
             Result = "(null)"
         Else
             Result = Marshal.PtrToStringUni(lpStr)
